@@ -37,4 +37,38 @@ Public Class Form1Tests
         Assert.Empty(Ctl(Of FlowLayoutPanel)("pnlPalette").Controls)
     End Sub
 
+    Private Function Swatches() As List(Of Control)
+        Return Ctl(Of FlowLayoutPanel)("pnlPalette").Controls.Cast(Of Control)().ToList()
+    End Function
+
+    Private Function Hexes() As String()
+        Return Swatches().Select(Function(s) s.Controls(1).Text).ToArray()
+    End Function
+
+    <Theory>
+    <InlineData("Complementary", 2, "#567CE6 #E6C056")>
+    <InlineData("Analogous", 3, Nothing)>
+    <InlineData("Triadic", 3, Nothing)>
+    <InlineData("Split Complementary", 3, Nothing)>
+    <InlineData("Tetradic (Rectangle)", 4, Nothing)>
+    <InlineData("Square", 4, Nothing)>
+    <InlineData("Shades", 6, Nothing)>
+    <InlineData("Monochromatic", 6, Nothing)>
+    <InlineData("Pastel", 12, Nothing)>
+    Public Sub HarmonyRuleBuildsItsSwatches(rule As String, count As Integer, hexList As String)
+        Dim cmb = Ctl(Of ComboBox)("cmbHarmony")
+        cmb.SelectedIndex = (cmb.Items.IndexOf(rule) + 1) Mod cmb.Items.Count
+        cmb.SelectedItem = rule
+        Assert.Equal(count, Swatches().Count)
+        For Each swatch In Swatches()
+            Assert.NotNull(swatch.Region)
+            Dim c = swatch.Controls(0).BackColor
+            Assert.Equal($"#{c.R:X2}{c.G:X2}{c.B:X2}", swatch.Controls(1).Text)
+            Assert.Equal($"RGB ({c.R}, {c.G}, {c.B})", swatch.Controls(2).Text)
+            Assert.Matches("^HSV \(\d+, \d+, \d+\)$", swatch.Controls(3).Text)
+            Assert.NotEmpty(swatch.Controls(4).Text)
+        Next
+        If hexList IsNot Nothing Then Assert.Equal(hexList.Split(" "c), Hexes())
+    End Sub
+
 End Class
