@@ -71,4 +71,96 @@ Public Class Form1Tests
         If hexList IsNot Nothing Then Assert.Equal(hexList.Split(" "c), Hexes())
     End Sub
 
+    ''' <summary>The labels, hex box, sliders and preview show c, and the palette is rebuilt around it.</summary>
+    Private Sub AssertShows(c As Color)
+        Dim hex = $"#{c.R:X2}{c.G:X2}{c.B:X2}"
+        Assert.Equal(hex, Ctl(Of Label)("lblHex").Text)
+        Assert.Equal(hex, Ctl(Of TextBox)("txtHexInput").Text)
+        Assert.Equal($"RGB({c.R}, {c.G}, {c.B})", Ctl(Of Label)("lblRGB").Text)
+        Assert.Equal({CInt(c.R), CInt(c.G), CInt(c.B)}, {Ctl(Of TrackBar)("trkR").Value, Ctl(Of TrackBar)("trkG").Value, Ctl(Of TrackBar)("trkB").Value})
+        Assert.Equal(c.ToArgb(), Ctl(Of Panel)("pnlPreview").BackColor.ToArgb())
+        Assert.Equal(hex, Hexes().FirstOrDefault())
+    End Sub
+
+    <Fact>
+    Public Sub SliderSetsTheColour()
+        Ctl(Of TrackBar)("trkR").Value = 255
+        Assert.Equal("R: 255", Ctl(Of Label)("lblR").Text)
+        Assert.Equal("HSV (311, 51, 100)", Ctl(Of Label)("lblHSV").Text)
+        AssertShows(Color.FromArgb(255, 124, 230))
+    End Sub
+
+    ''' <summary>Types input into the hex box and clicks Apply; returns the warning it showed, if any.</summary>
+    Private Function Apply(input As String) As String
+        Dim warning As String = Nothing
+        ' The warning is a modal MessageBox, so a timer started before the click closes it.
+        Dim closer As New Timer With {.Interval = 100}
+        AddHandler closer.Tick, Sub()
+                                    Dim box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f IsNot form)
+                                    If box Is Nothing Then Return
+                                    closer.Stop()
+                                    warning = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                                    box.Close()
+                                End Sub
+        closer.Start()
+        Ctl(Of TextBox)("txtHexInput").Text = input
+        Ctl(Of Button)("btnGenerate").PerformClick()
+        closer.Dispose()
+        Return warning
+    End Function
+
+    <Theory>
+    <InlineData("#12AB34", "#12AB34")>
+    <InlineData("F0A", "#FF00AA")>
+    <InlineData("0x12ab34", "#12AB34")>
+    Public Sub ApplySetsTheColourFromHex(input As String, expected As String)
+        Assert.Null(Apply(input))
+        AssertShows(ColorTranslator.FromHtml(expected))
+    End Sub
+
+    <Theory>
+    <InlineData("")>
+    <InlineData("GGGGGG")>
+    Public Sub ApplyWarnsOnInputThatIsNotAColour(input As String)
+        Assert.Equal("Invalid hex color.", Apply(input))
+        Assert.Equal("#567CE6", Ctl(Of Label)("lblHex").Text)
+        Assert.Equal(86, Ctl(Of TrackBar)("trkR").Value)
+        Assert.Empty(Swatches())
+    End Sub
+
+    <Fact>
+    Public Sub RandomColorSetsAColour()
+        Ctl(Of Button)("btnRandom").PerformClick()
+        AssertShows(Color.FromArgb(Ctl(Of TrackBar)("trkR").Value, Ctl(Of TrackBar)("trkG").Value, Ctl(Of TrackBar)("trkB").Value))
+    End Sub
+
+    <Fact>
+    Public Sub CopyHexPutsTheHexOnTheClipboard()
+        Dim btnCopy = Ctl(Of Button)("btnCopy")
+        Clipboard.SetText("none")
+        btnCopy.PerformClick()
+        Dim clock = Stopwatch.StartNew()
+        Assert.Equal("#567CE6", Clipboard.GetText())
+        Assert.Equal("Copied!", btnCopy.Text)
+        While btnCopy.Text = "Copied!" AndAlso clock.ElapsedMilliseconds < 3000
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Assert.Equal("Copy Hex", btnCopy.Text)
+        Assert.InRange(clock.ElapsedMilliseconds, 1100, 2000)
+    End Sub
+
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub SwatchClickMakesItsColourCurrent(onColourBlock As Boolean)
+        Ctl(Of ComboBox)("cmbHarmony").SelectedItem = "Triadic"
+        Dim swatch = Swatches()(1)
+        Dim c = swatch.Controls(0).BackColor
+        Dim target = If(onColourBlock, swatch.Controls(0), swatch)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {EventArgs.Empty})
+        AssertShows(c)
+        Assert.Equal(3, Swatches().Count)
+    End Sub
+
 End Class
