@@ -13,6 +13,10 @@ Public Class Form1
 ) As IntPtr
     End Function
 
+    <DllImport("Gdi32.dll")>
+    Private Shared Function DeleteObject(ByVal hObject As IntPtr) As Boolean
+    End Function
+
     ''' <summary>
     ''' Equals the "#567CE6" defaults of the hex text box and labels, so the first display matches
     ''' them.
@@ -427,7 +431,14 @@ Public Class Form1
 
     Private Sub GeneratePalette(sender As Object, e As EventArgs)
 
-        ' Old swatches are removed first so that each call shows only the current harmony.
+        ' Old swatches are removed first so that each call shows only the current harmony. Each is
+        ' disposed, with its labels' fonts, so that their window and font handles are released.
+        For i = pnlPalette.Controls.Count - 1 To 0 Step -1
+            For Each child As Control In pnlPalette.Controls(i).Controls
+                If TypeOf child Is Label Then child.Font.Dispose()
+            Next
+            pnlPalette.Controls(i).Dispose()
+        Next
         pnlPalette.Controls.Clear()
 
         Dim harmonyColors =
@@ -447,8 +458,11 @@ Public Class Form1
             .Cursor = Cursors.Hand
         }
             ' The right and bottom edges of a GDI region are exclusive, so 141 and 221 cover the
-            ' full 140×220 panel. The value 12 is the corner ellipse size.
-            pnlSwatch.Region = Region.FromHrgn(CreateRoundRectRgn(0, 0, 141, 221, 12, 12))
+            ' full 140×220 panel. The value 12 is the corner ellipse size. FromHrgn copies the
+            ' region, so the handle is deleted once it is copied.
+            Dim hRgn = CreateRoundRectRgn(0, 0, 141, 221, 12, 12)
+            pnlSwatch.Region = Region.FromHrgn(hRgn)
+            DeleteObject(hRgn)
 
             Dim pnlColor = New Panel With {
             .Size = New Size(140, 100),

@@ -1,4 +1,4 @@
-/* Stand-in for the one Windows Gdi32.dll function that src/Form1.vb imports, CreateRoundRectRgn.
+/* Stand-in for the Windows Gdi32.dll functions that src/Form1.vb imports, CreateRoundRectRgn and DeleteObject.
  * Built into stubs/libGdi32.so, which Mono finds for "Gdi32.dll" through LD_LIBRARY_PATH.
  * Mono's Region.FromHrgn hands the handle to libgdiplus's GdipCreateRegionHrgn, which takes it as a
  * GpRegion and clones it, so this returns a libgdiplus region: the rounded rectangle of the given
@@ -12,6 +12,7 @@ int GdipAddPathArcI(GpPath *path, int x, int y, int width, int height, float sta
 int GdipClosePathFigure(GpPath *path);
 int GdipCreateRegionPath(GpPath *path, GpRegion **region);
 int GdipDeletePath(GpPath *path);
+int GdipDeleteRegion(GpRegion *region);
 
 void *CreateRoundRectRgn(int nLeftRect, int nTopRect, int nRightRect, int nBottomRect,
                          int nWidthEllipse, int nHeightEllipse)
@@ -30,4 +31,10 @@ void *CreateRoundRectRgn(int nLeftRect, int nTopRect, int nRightRect, int nBotto
     GdipCreateRegionPath(path, &region);
     GdipDeletePath(path);
     return region;
+}
+
+/* The handles given out above are libgdiplus regions, so deleting one frees that region. */
+int DeleteObject(void *hObject)
+{
+    return hObject != 0 && GdipDeleteRegion(hObject) == 0;
 }

@@ -161,6 +161,7 @@ Public Class Form1Tests
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {EventArgs.Empty})
         AssertShows(c)
         Assert.Equal(3, Swatches().Count)
+        Assert.True(swatch.IsDisposed)
     End Sub
 
 End Class
