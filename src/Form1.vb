@@ -43,13 +43,13 @@ Public Class Form1
     End Sub
 
     Private Sub InitializeRuntimeControls()
-        Dim pnlTop = New Panel With {
+        Dim pnlLeft = New Panel With {
     .Dock = DockStyle.Left,
     .Width = 320,
     .BackColor = Color.White,
     .Padding = New Padding(20)
 }
-        Me.Controls.Add(pnlTop)
+        Me.Controls.Add(pnlLeft)
 
         Dim y As Integer = 25
 
@@ -60,7 +60,7 @@ Public Class Form1
     .Location = New Point(20, y),
     .ForeColor = Color.FromArgb(30, 30, 30)
 }
-        pnlTop.Controls.Add(lblTitle)
+        pnlLeft.Controls.Add(lblTitle)
 
         y += 45
 
@@ -70,7 +70,7 @@ Public Class Form1
     .AutoSize = True,
     .ForeColor = Color.Gray
 }
-        pnlTop.Controls.Add(lblHarmony)
+        pnlLeft.Controls.Add(lblHarmony)
 
         y += 22
 
@@ -95,30 +95,30 @@ Public Class Form1
         ' The SelectedIndexChanged handler is attached only at the end of this method, so this
         ' assignment triggers no palette build.
         cmbHarmony.SelectedIndex = 0
-        pnlTop.Controls.Add(cmbHarmony)
+        pnlLeft.Controls.Add(cmbHarmony)
 
         y += 50
 
         lblR = New Label With {.Text = "R: 128", .Location = New Point(20, y), .AutoSize = True, .ForeColor = Color.Crimson, .Font = New Font("Segoe UI", 8.0F, FontStyle.Bold)}
         trkR = New TrackBar With {.Location = New Point(20, y + 18), .Width = 280, .Minimum = 0, .Maximum = 255, .TickStyle = TickStyle.None, .Value = 128}
-        pnlTop.Controls.Add(lblR)
-        pnlTop.Controls.Add(trkR)
+        pnlLeft.Controls.Add(lblR)
+        pnlLeft.Controls.Add(trkR)
         AddHandler trkR.ValueChanged, AddressOf TrackBars_ValueChanged
 
         y += 65
 
         lblG = New Label With {.Text = "G: 128", .Location = New Point(20, y), .AutoSize = True, .ForeColor = Color.ForestGreen, .Font = New Font("Segoe UI", 8.0F, FontStyle.Bold)}
         trkG = New TrackBar With {.Location = New Point(20, y + 18), .Width = 280, .Minimum = 0, .Maximum = 255, .TickStyle = TickStyle.None, .Value = 128}
-        pnlTop.Controls.Add(lblG)
-        pnlTop.Controls.Add(trkG)
+        pnlLeft.Controls.Add(lblG)
+        pnlLeft.Controls.Add(trkG)
         AddHandler trkG.ValueChanged, AddressOf TrackBars_ValueChanged
 
         y += 65
 
         lblB = New Label With {.Text = "B: 128", .Location = New Point(20, y), .AutoSize = True, .ForeColor = Color.RoyalBlue, .Font = New Font("Segoe UI", 8.0F, FontStyle.Bold)}
         trkB = New TrackBar With {.Location = New Point(20, y + 18), .Width = 280, .Minimum = 0, .Maximum = 255, .TickStyle = TickStyle.None, .Value = 128}
-        pnlTop.Controls.Add(lblB)
-        pnlTop.Controls.Add(trkB)
+        pnlLeft.Controls.Add(lblB)
+        pnlLeft.Controls.Add(trkB)
         AddHandler trkB.ValueChanged, AddressOf TrackBars_ValueChanged
         y += 75
 
@@ -128,7 +128,7 @@ Public Class Form1
     .AutoSize = True,
     .ForeColor = Color.Gray
 }
-        pnlTop.Controls.Add(lblHexInput)
+        pnlLeft.Controls.Add(lblHexInput)
 
         y += 22
 
@@ -139,7 +139,7 @@ Public Class Form1
     .BorderStyle = BorderStyle.FixedSingle,
     .Font = New Font("Consolas", 10.0F)
 }
-        pnlTop.Controls.Add(txtHexInput)
+        pnlLeft.Controls.Add(txtHexInput)
 
         btnGenerate = New Button With {
     .Text = "Apply",
@@ -153,7 +153,7 @@ Public Class Form1
 }
         btnGenerate.FlatAppearance.BorderSize = 0
         AddHandler btnGenerate.Click, AddressOf BtnGenerate_Click
-        pnlTop.Controls.Add(btnGenerate)
+        pnlLeft.Controls.Add(btnGenerate)
 
         y += 55
 
@@ -167,7 +167,7 @@ Public Class Form1
     .Cursor = Cursors.Hand
 }
         AddHandler btnRandom.Click, AddressOf BtnRandom_Click
-        pnlTop.Controls.Add(btnRandom)
+        pnlLeft.Controls.Add(btnRandom)
 
         btnCopy = New Button With {
     .Text = "Copy Hex",
@@ -181,7 +181,7 @@ Public Class Form1
 }
         btnCopy.FlatAppearance.BorderSize = 0
         AddHandler btnCopy.Click, AddressOf BtnCopy_Click
-        pnlTop.Controls.Add(btnCopy)
+        pnlLeft.Controls.Add(btnCopy)
 
         y += 60
 
@@ -191,7 +191,7 @@ Public Class Form1
     .AutoSize = True,
     .ForeColor = Color.Gray
 }
-        pnlTop.Controls.Add(lblSelected)
+        pnlLeft.Controls.Add(lblSelected)
 
         y += 22
 
@@ -201,7 +201,7 @@ Public Class Form1
     .BorderStyle = BorderStyle.None,
     .BackColor = CurrentColor
 }
-        pnlTop.Controls.Add(pnlPreview)
+        pnlLeft.Controls.Add(pnlPreview)
 
         lblHex = New Label With {
     .Text = "#567CE6",
@@ -210,7 +210,7 @@ Public Class Form1
     .Font = New Font("Consolas", 11.0F, FontStyle.Bold),
     .ForeColor = Color.FromArgb(40, 40, 40)
 }
-        pnlTop.Controls.Add(lblHex)
+        pnlLeft.Controls.Add(lblHex)
         lblKnownColor = New Label With {
             .Text = "N/A",
             .Location = New Point(175, y + 90),
@@ -219,7 +219,7 @@ Public Class Form1
             .ForeColor = Color.Gray
         }
 
-        pnlTop.Controls.Add(lblKnownColor)
+        pnlLeft.Controls.Add(lblKnownColor)
         lblRGB = New Label With {
     .Text = "RGB(86, 124, 230)",
     .Location = New Point(20, y + 115),
@@ -227,7 +227,7 @@ Public Class Form1
     .Font = New Font("Consolas", 9.0F),
     .ForeColor = Color.Gray
 }
-        pnlTop.Controls.Add(lblRGB)
+        pnlLeft.Controls.Add(lblRGB)
 
         lblHSV = New Label With {
     .Text = "HSV(224, 63, 90)",
@@ -236,7 +236,7 @@ Public Class Form1
     .Font = New Font("Consolas", 9.0F),
     .ForeColor = Color.Gray
 }
-        pnlTop.Controls.Add(lblHSV)
+        pnlLeft.Controls.Add(lblHSV)
 
         Dim pnlContainer = New Panel With {
     .Dock = DockStyle.None,
