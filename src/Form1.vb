@@ -471,16 +471,14 @@ Public Class Form1
         }
             pnlSwatch.Controls.Add(pnlColor)
 
-            Dim hexText = $"#{c.R:X2}{c.G:X2}{c.B:X2}"
-
-            Dim lblH = New Label With {
-            .Text = hexText,
+            Dim hexLabel = New Label With {
+            .Text = $"#{c.R:X2}{c.G:X2}{c.B:X2}",
             .Location = New Point(10, 110),
             .AutoSize = True,
             .Font = New Font("Consolas", 10.0F, FontStyle.Bold),
             .ForeColor = Color.FromArgb(50, 50, 50)
         }
-            pnlSwatch.Controls.Add(lblH)
+            pnlSwatch.Controls.Add(hexLabel)
 
             Dim rgbLabel = New Label With {
     .Text = $"RGB ({c.R}, {c.G}, {c.B})",
